@@ -171,6 +171,37 @@ Partial Public Class FInsertaKardexDirecto
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Writes the grade of the dialog into the kardex and, when it went in, into the grid and the
+    ''' student's notes. Nothing is recorded when DTCampos has no grid column for the exam type.
+    ''' </summary>
+    Private Sub InsertarCalificacion(ByVal noOportunidad As Int16)
+        Dim msg_error As String = ""
+        Dim campo As String = ""
+        Dim tipoExamen As Int16 = cb_tipo_examen.SelectedValue
+        Dim calificacion As String = ObtenerCalificacion(tipoExamen)
+
+        If Not ValidarTipoExamen(campo, tipoExamen.ToString) Then
+            MessageBox.Show("No existe una columna de calificación para el tipo de EXAMEN seleccionado", "AVISO", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Exit Sub
+        End If
+
+        Dim ciclo_escolar As String = CStr(cb_ciclo_periodo.SelectedValue).Substring(0, CStr(cb_ciclo_periodo.SelectedValue).LastIndexOf("-") - 1)
+        Dim periodo As String = CStr(cb_ciclo_periodo.SelectedValue).Substring(CStr(cb_ciclo_periodo.SelectedValue).LastIndexOf("-") + 2, 2)
+        Dim mes As Int16 = IIf(tipoExamen <> 4, 0, RegresaMes(cb_mes.Text))
+        Dim edoMateria As Char = Regresa_EdoMateriaxCalificacion(tb_calificacion.Text, clave_grado)
+
+        Dim resultado As INSERTO = Inserta_Kardex_BD(calificacion, ciclo_escolar, periodo, tipoExamen, cb_profesor.SelectedValue, dtp_fecha.Value.ToShortDateString, noOportunidad, msg_error, edoMateria, 0, mes, 0, cb_tipo_ingreso.SelectedValue)
+        If resultado = INSERTO.SI OrElse resultado = INSERTO.ACTUALIZO_CALIF OrElse resultado = INSERTO.ACTUALIZO_ALGO Then
+            InsertarNuevoRegistroEnDGV("000", cb_profesor.Text, cb_profesor.SelectedValue, ciclo_escolar, periodo, mes, tipoExamen, cb_tipo_ingreso.SelectedValue, calificacion, campo)
+            InsertarObservacion()
+            actualizar = True
+            Reiniciar_Campos(True, edoMateria = "A"c)
+        ElseIf msg_error <> "" Then
+            MessageBox.Show(msg_error, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
+    End Sub
+
     Private Function ObtenerCalificacion(ByVal tipoExamen As Int16) As String
         Dim calificacion As String
         Dim clscomunes = New ComunesCalif.Comunes
@@ -200,8 +231,8 @@ Partial Public Class FInsertaKardexDirecto
 
         Dim dt = CType(dv_calificaciones.DataSource, DataTable)
         Dim campoModalidad = ObtenerCampoModalidad(tipoExamen)
-        ' Rows are matched on professor, cycle, period and group. An existing match is left
-        ' unchanged, and only the layout below is refreshed.
+        ' Rows are matched on professor, cycle, period and group. The grade and its modality are
+        ' written into the row found, or into a new one.
         Dim row As DataRow = (From row1 In dt.Rows.Cast(Of Object)
                    Where row1("rpeProfesor") = rpeProfesor AndAlso
                          row1("CicloEscolar") = cicloEscolar AndAlso
@@ -209,9 +240,7 @@ Partial Public Class FInsertaKardexDirecto
                          row1("claveGrupo") = claveGrupo
                    Select row1).FirstOrDefault
 
-        If Not row Is Nothing Then
-            'Row ya existe
-        Else
+        If row Is Nothing Then
             'row no existe
             row = dt.NewRow
             row("profesor") = profesor
@@ -220,13 +249,12 @@ Partial Public Class FInsertaKardexDirecto
             row("periodo") = periodo
             row("claveGrupo") = claveGrupo
             row("mesRegularizacion") = mesRegularizacion
-            ' Types 9, 10 and 11 store their modality in tipoModalidadP; every other type uses
-            ' tipoModalidadK.
-            row(campoModalidad) = modalidad
-            row(campo) = calificacion
-
             dt.Rows.Add(row)
         End If
+        ' Types 9, 10 and 11 store their modality in tipoModalidadP; every other type uses
+        ' tipoModalidadK.
+        row(campoModalidad) = modalidad
+        row(campo) = calificacion
         dv_calificaciones.DataSource = dt
         ' Visibility and widths are recomputed after every add, because a new row can fill a
         ' column that was empty.

@@ -130,17 +130,6 @@ Partial Public Class FInsertaKardexDirecto
     End Function
 
     ''' <summary>
-    ''' The numbers are the clave_tipo_examen codes stored in the kardex, so they must not be
-    ''' renumbered.
-    ''' </summary>
-    Private Enum TIPOEXAMENVAL
-        [ORDINARIO] = 1
-        [EXTRA] = 2
-        [TITULO] = 3
-        [REGU] = 4
-        [PASANTIA] = 5
-    End Enum
-    ''' <summary>
     ''' Returns True to let the grade be saved and False to cancel; each False path has either shown
     ''' a message or had the user answer No.
     ''' </summary>
@@ -263,15 +252,14 @@ Partial Public Class FInsertaKardexDirecto
             Dim ciclo_kardex As String = fila("clave_ciclo_escolar")
             Dim periodo_kardex As String = fila("periodo")
 
-            ' A row is skipped only when both its cycle and its period differ from the ones asked
-            ' for, so a row that matches either one still takes part in the comparison.
-            If ciclo_kardex <> ciclo And periodo_kardex <> periodo Then
+            ' A row of another cycle or another period is skipped.
+            If ciclo_kardex <> ciclo OrElse periodo_kardex <> periodo Then
                 Continue For
             End If
             ' The stored code is read through TIPOEXAMEN but compared with TIPOEXAMENVAL by its
             ' number, so both enumerations must number the exam types alike.
             Dim tipo_examen_Default As TIPOEXAMEN = fila("clave_tipo_examen")
-            Dim mesKardex As Int16 = fila("clave_tipo_examen")
+            Dim mesKardex As Int16 = fila("mesregularizacion")
             If tipoExamen <> TIPOEXAMENVAL.REGU Then
                 If tipo_examen_Default = tipoExamen Then
                     Return True

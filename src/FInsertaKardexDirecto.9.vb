@@ -89,6 +89,8 @@ Partial Public Class FInsertaKardexDirecto
         REG = 4 'REGULARIZACION
     End Enum
 
+    ' The numbers are the clave_tipo_examen codes stored in the kardex, so they must not be
+    ' renumbered.
     Public Enum TIPOEXAMENVAL
         ORDINARIO = 1
         EXTRA = 2
