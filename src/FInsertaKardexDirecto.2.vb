@@ -381,7 +381,7 @@ Partial Public Class FInsertaKardexDirecto
         dv_calificaciones.Columns("claveGrupo").Visible = False
         dv_calificaciones.Columns("mesRegularizacion").Visible = False
         dv_calificaciones.Columns("tipoModalidadP").Visible = False
-        dv_calificaciones.Columns("tipoModalidadk").Visible = False
+        dv_calificaciones.Columns("tipoModalidadK").Visible = False
 
     End Sub
 

@@ -16,9 +16,9 @@ Public Class ServidorTds
     Public ReadOnly Property Puerto As Integer
     Public ReadOnly Property Procedimientos As Procedimientos
 
-    ''' <summary>Carga los datos del archivo indicado, o de datos.txt junto al ensamblado.</summary>
+    ''' <summary>Carga los datos del archivo indicado, o de datos.txt junto al programa.</summary>
     Public Sub New(Optional ByVal rutaDatos As String = Nothing)
-        If rutaDatos Is Nothing Then rutaDatos = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ServidorTds).Assembly.Location), "datos.txt")
+        If rutaDatos Is Nothing Then rutaDatos = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "datos.txt")
         Procedimientos = New Procedimientos(File.ReadAllLines(rutaDatos, Encoding.UTF8))
     End Sub
 
