@@ -85,4 +85,51 @@ Public Class PruebasTrabajos
             Assert.False(dialogo.Visible)
         End Using
     End Sub
+    <Fact>
+    Public Sub RegularizacionPideMesUnaPorMesYTopeDeLaCarrera()
+        Using e As New Escenario()
+            Dim dialogo = e.Abrir("200002", "1101")
+            Assert.Equal(0, dialogo.lytInformacion.RowStyles(2).Height)
+            dialogo.cb_tipo_examen.SelectedValue = 4
+            Assert.True(dialogo.cb_mes.Visible)
+            Assert.True(dialogo.lytInformacion.RowStyles(2).Height > 0)
+            e.Insertar(dialogo, 4, "2023-2024 - 01", #11/20/2023#, "5")
+            e.Insertar(dialogo, 4, "2023-2024 - 01", #11/20/2023#, "5", "Noviembre")
+            e.Insertar(dialogo, 4, "2023-2024 - 01", #11/22/2023#, "5", "Noviembre")
+            e.Insertar(dialogo, 4, "2022-2023 - 01", #11/20/2022#, "5", "Noviembre")
+            e.Insertar(dialogo, 4, "2023-2024 - 01", #12/5/2023#, "5", "Diciembre")
+            Assert.Equal({"AVISO: Es necesario que seleccione el MES",
+                          "AVISO: Ya tiene registrado el REGULARIZACIÓN en el ciclo",
+                          "AVISO: Solamente tienes: 2. no es posible insertar esta calificación en oportunidad: 3"}, e.Mensajes)
+            Dim regularizaciones = e.Kardex(200002).Where(Function(r) CInt(r("clave_tipo_examen")) = 4).ToList()
+            Assert.Equal({"2023-2024 11 1", "2022-2023 11 2"}, regularizaciones.Select(Function(r) r("clave_ciclo_escolar") & " " & r("mesregularizacion") & " " & r("numero_oportunidad")))
+            Assert.Equal({"2023-2024 5.0", "2022-2023 5.0"}, e.Calificaciones.Rows.Cast(Of DataRow).Select(Function(r) r("cicloEscolar") & " " & r("regularizacion")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExamenDirectoRechazadoSiSeInscribioOCurso()
+        Using e As New Escenario()
+            e.Insertar(e.Abrir("200003", "1201"), 12, "2023-2024 - 01", #10/15/2023#, "8")
+            e.Insertar(e.Abrir("200002", "1101"), 13, "2023-2024 - 01", #10/15/2023#, "AC")
+            e.Insertar(e.Abrir("200004", "1102"), 12, "2023-2024 - 01", #10/15/2023#, "9")
+            Assert.Equal({"ERROR: INSCRITA en: 2023-2024-01" & vbCrLf & vbCrLf & "Este examen no permite haberla tenido inscrita.",
+                          "ERROR: La materia ya fué CURSADA en: 2023-2024-01" & vbCrLf & vbCrLf & "Este examen no permite haberla cursado.",
+                          "ERROR: Ya tiene un registro con ese tipo de examen en: 2022-2023-02" & vbCrLf & vbCrLf & "Este examen no permite tener otro registro con el mismo tipo de examen a registrar."}, e.Mensajes)
+            Assert.Empty(e.Kardex(200003))
+            Assert.Single(e.Kardex(200002))
+            Assert.Single(e.Kardex(200004))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElCicloMuestraSusMeses()
+        Using e As New Escenario()
+            Dim dialogo = e.Abrir("200001", "1101")
+            dialogo.cb_ciclo_periodo.SelectedValue = "2022-2023 - 02"
+            Assert.Equal("ENERO - JUNIO 2023", dialogo.lab_periodo.Text)
+            dialogo.cb_ciclo_periodo.SelectedValue = "2019-2020 - 01"
+            Assert.Equal("AGOSTO - DICIEMBRE 2019", dialogo.lab_periodo.Text)
+        End Using
+    End Sub
 End Class
