@@ -96,14 +96,16 @@ Public Class PruebasTrabajos
             e.Insertar(dialogo, 4, "2023-2024 - 01", #11/20/2023#, "5")
             e.Insertar(dialogo, 4, "2023-2024 - 01", #11/20/2023#, "5", "Noviembre")
             e.Insertar(dialogo, 4, "2023-2024 - 01", #11/22/2023#, "5", "Noviembre")
-            e.Insertar(dialogo, 4, "2022-2023 - 01", #11/20/2022#, "5", "Noviembre")
             e.Insertar(dialogo, 4, "2023-2024 - 01", #12/5/2023#, "5", "Diciembre")
+            ' El mismo mes en otro ciclo no cuenta como repetido; lo detiene el tope de la carrera.
+            e.Insertar(dialogo, 4, "2022-2023 - 01", #11/20/2022#, "5", "Noviembre")
             Assert.Equal({"AVISO: Es necesario que seleccione el MES",
                           "AVISO: Ya tiene registrado el REGULARIZACIÓN en el ciclo",
                           "AVISO: Solamente tienes: 2. no es posible insertar esta calificación en oportunidad: 3"}, e.Mensajes)
             Dim regularizaciones = e.Kardex(200002).Where(Function(r) CInt(r("clave_tipo_examen")) = 4).ToList()
-            Assert.Equal({"2023-2024 11 1", "2022-2023 11 2"}, regularizaciones.Select(Function(r) r("clave_ciclo_escolar") & " " & r("mesregularizacion") & " " & r("numero_oportunidad")))
-            Assert.Equal({"2023-2024 5.0", "2022-2023 5.0"}, e.Calificaciones.Rows.Cast(Of DataRow).Select(Function(r) r("cicloEscolar") & " " & r("regularizacion")))
+            Assert.Equal({"2023-2024 11 1", "2023-2024 12 2"}, regularizaciones.Select(Function(r) r("clave_ciclo_escolar") & " " & r("mesregularizacion") & " " & r("numero_oportunidad")))
+            Dim fila = Assert.Single(e.Calificaciones.Rows.Cast(Of DataRow))
+            Assert.Equal({"2023-2024", "5.0"}, {fila("cicloEscolar"), fila("regularizacion")})
         End Using
     End Sub
 
