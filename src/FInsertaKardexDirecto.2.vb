@@ -142,6 +142,10 @@ Partial Public Class FInsertaKardexDirecto
                             Dim noop As New Calcular_No_Oportunidad.CCalcularNoOportunidad(clave_unica, cve_materia, ciclo_escolar, periodo, My.Settings.escolarConnectionString.ToString, cb_tipo_examen.SelectedValue, carrera, plan_estudios, parcialesxmateria)
 
                             noop.Calcula_Oportunidad_Nueva("", noOportunidad1, noOportunidad2, msg_error, generacion)
+                            If msg_error <> "" Then
+                                MessageBox.Show(msg_error, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                Exit Sub
+                            End If
 
                             ' Type 4 is the only type that carries a month and is capped by the
                             ' career's number of regularization attempts. An attempt number above

@@ -379,8 +379,8 @@ Partial Public Class FInsertaKardexDirecto
 
     ''' <summary>
     ''' Works like Valida_Examen_Ordinario, but the failed ordinary grade must lie between 5 and 5.9
-    ''' inclusive. So 5.5 qualifies, while 4.8, 6, SD or NP give False at once. A grade such as NA
-    ''' or AC on a non-passed record cannot convert to Double and throws.
+    ''' inclusive. So 5.5 qualifies, while 4.8, 6, SD, NP or NA give False at once. A grade such
+    ''' as AC on a non-passed record cannot convert to Double and throws.
     ''' </summary>
     Private Function Valida_Examen_Extra_Ordinario(ByVal DT_Kardex As DataTable, _
                                                    ByVal clave_materia As String, _
@@ -407,7 +407,8 @@ Partial Public Class FInsertaKardexDirecto
                         If DT_Kardex.Rows(i).Item("estado_materia") = "A"c Then Return False
 
                         If CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "SD" OrElse _
-                           CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NP" Then
+                           CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NP" OrElse _
+                           CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NA" Then
                             Return False
                         End If
 
@@ -425,7 +426,8 @@ Partial Public Class FInsertaKardexDirecto
                         If DT_Kardex.Rows(i).Item("estado_materia") = "A"c Then Return False
 
                         If CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "SD" OrElse _
-                           CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NP" Then
+                           CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NP" OrElse _
+                           CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NA" Then
                             Return False
                         End If
 
@@ -450,7 +452,7 @@ Partial Public Class FInsertaKardexDirecto
     End Function
 
     ''' <summary>
-    ''' Checks earlier extraordinary records rather than ordinary ones. SD gives False, NP or a
+    ''' Checks earlier extraordinary records rather than ordinary ones. SD gives False, NP, NA or a
     ''' numeric grade up to 5.9 counts, and anything higher gives False. As in the other checks,
     ''' True needs tipo_modalidad -1.
     ''' </summary>
@@ -479,7 +481,7 @@ Partial Public Class FInsertaKardexDirecto
                         If DT_Kardex.Rows(i).Item("estado_materia") = "A"c Then Return False
                         If CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "SD" Then
                             Return False
-                        ElseIf CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NP" Then
+                        ElseIf CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NP" OrElse CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NA" Then
                             tmp_aprueba = True
                         ElseIf CType(CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim(), Double) <= 5.9 Then
                             tmp_aprueba = True
@@ -495,7 +497,7 @@ Partial Public Class FInsertaKardexDirecto
 
                         If CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "SD" Then
                             Return False
-                        ElseIf CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NP" Then
+                        ElseIf CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NP" OrElse CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NA" Then
                             tmp_aprueba = True
                         ElseIf CType(CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim(), Double) <= 5.9 Then
                             tmp_aprueba = True
@@ -515,9 +517,10 @@ Partial Public Class FInsertaKardexDirecto
     End Function
 
     ''' <summary>
-    ''' Checks the ordinary records for a title exam. SD gives False, while NP or a grade of 4.9 or
-    ''' less counts directly. A grade above 4.9, say 5.2, also needs Valida_Examen_Extra_Titulo to
-    ''' accept the extraordinary record, which is called with the same tipo_modalidad.
+    ''' Checks the ordinary records for a title exam. SD gives False, while NP, NA or a grade of 4.9
+    ''' or less counts directly. A grade above 4.9, say 5.2, also needs Valida_Examen_Extra_Titulo to
+    ''' accept the extraordinary record, which is called with the same tipo_modalidad. As in the
+    ''' other checks, True needs tipo_modalidad -1.
     ''' </summary>
     Private Function Valida_Examen_Titulo(ByVal DT_Kardex As DataTable, _
                                                 ByVal clave_materia As String, _
@@ -544,7 +547,7 @@ Partial Public Class FInsertaKardexDirecto
 
                         If CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "SD" Then
                             Return False
-                        ElseIf CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NP" Then
+                        ElseIf CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NP" OrElse CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NA" Then
                             tmp_aprueba = True
                         ElseIf CType(CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim(), Double) > 4.9 Then
                             If Valida_Examen_Extra_Titulo(DT_Kardex, clave_materia, ciclo, periodo, numero_oportunidad, tipo_modalidad) Then
@@ -564,7 +567,7 @@ Partial Public Class FInsertaKardexDirecto
 
                         If CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "SD" Then
                             Return False
-                        ElseIf CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NP" Then
+                        ElseIf CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NP" OrElse CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "NA" Then
                             tmp_aprueba = True
                         ElseIf CType(CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim(), Double) > 4.9 Then
                             If Valida_Examen_Extra_Titulo(DT_Kardex, clave_materia, ciclo, periodo, numero_oportunidad, tipo_modalidad) Then
@@ -579,6 +582,10 @@ Partial Public Class FInsertaKardexDirecto
                 End If
             End If
         Next
+        If tipo_modalidad = -1 Then
+            If tmp_aprueba Then Return True
+        End If
+
         Return False
 
     End Function

@@ -41,10 +41,10 @@ Partial Public Class FInsertaKardexDirecto
             ' CShort throws when plan_estudios is not numeric text; the Catch below turns that
             ' into -1.
             Dim ds As DataSet = Consulta_Materia_Inscrita_PreInscrita_BD(clave_unica, cve_materia, CShort(plan_estudios), carrera, errores, generacion)
-            ' Getting no DataSet back is treated as no conflict. This covers a query that raised
-            ' an error, which was already shown to the user.
-            If ds Is Nothing Then
-                Return 0
+            ' A query that raised an error (already shown to the user) or gave no DataSet back
+            ' blocks the insert as an exception.
+            If errores OrElse ds Is Nothing Then
+                Return -1
             End If
             If ds.Tables(0) IsNot Nothing AndAlso ds.Tables(0).Rows.Count > 0 Then
                 For i As Short = 0 To CShort(ds.Tables(0).Rows.Count - 1)

@@ -28,6 +28,7 @@ Module Calificaciones
                 End If
             Next
         End If
+        If dataset_calificaciones_ins Is Nothing Then Exit Function
         'Inserta todas las materias de kardex que tenga el dataset de entrada
         For i = 0 To dataset_calificaciones_ins.Tables(1).Rows.Count() - 1
             If (dataset_calificaciones_ins.Tables(1).Rows(i).Item("clave_materia") = clave_materia) Then

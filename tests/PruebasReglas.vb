@@ -115,6 +115,32 @@ Public Class PruebasReglas
     End Sub
 
     <Fact>
+    Public Sub SiFallaLaConsultaDeInscripcionOLaDeOportunidadNoSeInserta()
+        Using e As New Escenario()
+            Dim inscripciones As DataTable = e.Servidor.Procedimientos.Tablas("inscripciones")
+            e.Servidor.Procedimientos.Tablas.Remove("inscripciones")
+            Dim dialogo = e.Abrir("200001", "1101")
+            e.Insertar(dialogo, 1, "2023-2024 - 01", #10/15/2023#, "8")
+            Assert.Equal(2, e.Mensajes.Count)
+            Assert.StartsWith("ERROR: System.Data.SqlClient.SqlException", e.Mensajes(0))
+            Assert.Equal("ERROR: Ocurrió un excepción al validar.", e.Mensajes(1))
+            Assert.Empty(e.Kardex(200001))
+
+            ' Sin servidor en la cadena que usa el cálculo de la oportunidad.
+            e.Servidor.Procedimientos.Tablas.Add("inscripciones", inscripciones)
+            e.Mensajes.Clear()
+            Dim libre As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            libre.Start()
+            Dim puerto As Integer = CType(libre.LocalEndpoint, Net.IPEndPoint).Port
+            libre.Stop()
+            Global.Inserta_Kardex_Directo.My.MySettings.Default.ChangeConnectionString = "Data Source=127.0.0.1," & puerto & ";User ID=prueba;Password=prueba;Connect Timeout=2"
+            e.Insertar(dialogo, 1, "2023-2024 - 01", #10/15/2023#, "8")
+            Assert.StartsWith("ERROR: ", Assert.Single(e.Mensajes))
+            Assert.Empty(e.Kardex(200001))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SinClavesDeInglesElDialogoSeCierra()
         Using e As New Escenario()
             e.Servidor.Procedimientos.Tablas("materias").Select("ingles = 1")(0)("ingles") = 0
