@@ -158,7 +158,7 @@ Namespace DataSet1TableAdapters
         End Function
     End Class
 
-    Public Class CiclosEscolares
+    Public Class CiclosEscolaresTableAdapter
         Inherits AdaptadorBase
 
         Public Function Fill(ByVal tabla As DataTable, ByVal carrera As String, ByVal plan As String, ByVal area As Short, ByVal generacion As Short) As Integer

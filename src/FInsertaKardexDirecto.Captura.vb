@@ -298,7 +298,7 @@ salir:
     End Function
 
     Private Function ValidarCalificacion(ByVal obj_tipo_validacion As TIPO_VALIDACION, ByVal calificacion As String, ByRef tipoRegistroKardex As TREGISTRO_KARDEX) As Boolean
-        Dim posible_enero As Double = 0
+        Dim posible_numero As Double = 0
         If obj_tipo_validacion = TIPO_VALIDACION.ALPHA_NUMERO Then
             'validamos segun el tipo de material
             If Not calificacion Is DBNull.Value AndAlso Not calificacion Is Nothing AndAlso calificacion <> "" Then
@@ -312,10 +312,10 @@ salir:
                     ' Accepted numbers have only digits and a point and are at most 10. A minus
                     ' sign fails the character check, so the range is 0 to 10. Examples: "9.5"
                     ' passes, "-1" and "11" fail.
-                    posible_enero = CDbl(calificacion)
+                    posible_numero = CDbl(calificacion)
                     ' The Double is turned back into a string for the character check, so what is
                     ' checked is the number's text form, not the typed text.
-                    If Not Validar_Calificacion_Numerica(posible_enero) = True Then
+                    If Not Validar_Calificacion_Numerica(posible_numero) = True Then
                         MessageBox.Show("Caracter NO Permitido", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Return False
                     Else
@@ -377,8 +377,8 @@ salir:
                         tipoRegistroKardex = TREGISTRO_KARDEX.CALIFICACION
                         Return True
                     End If
-                    posible_enero = CDbl(calificacion)
-                    If Not Validar_Calificacion_Numerica(posible_enero) = True Then
+                    posible_numero = CDbl(calificacion)
+                    If Not Validar_Calificacion_Numerica(posible_numero) = True Then
                         MessageBox.Show("Caracter NO Permitido", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Return False
                     Else

@@ -13,7 +13,7 @@ Partial Class FInsertaKardexDirecto
     Friend WithEvents TiposExamenBindingSource As System.Windows.Forms.BindingSource
     Friend WithEvents TiposExamenTableAdapter As Inserta_Kardex_Directo.DataSet1TableAdapters.TiposExamenTableAdapter
     Friend WithEvents CiclosEscolaresBindingSource As System.Windows.Forms.BindingSource
-    Friend WithEvents CiclosEscolaresTableAdapter As Inserta_Kardex_Directo.DataSet1TableAdapters.CiclosEscolares
+    Friend WithEvents CiclosEscolaresTableAdapter As Inserta_Kardex_Directo.DataSet1TableAdapters.CiclosEscolaresTableAdapter
     Friend WithEvents b_insertar As System.Windows.Forms.Button
     Friend WithEvents lab_nombre_materia As System.Windows.Forms.Label
     Friend WithEvents lab_revalidadas2 As System.Windows.Forms.Label

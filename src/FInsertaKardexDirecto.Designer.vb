@@ -33,7 +33,7 @@ Partial Class FInsertaKardexDirecto
         Me.tb_calificacion = New System.Windows.Forms.TextBox
         Me.lab_periodo = New System.Windows.Forms.Label
         Me.TiposExamenTableAdapter = New Inserta_Kardex_Directo.DataSet1TableAdapters.TiposExamenTableAdapter
-        Me.CiclosEscolaresTableAdapter = New Inserta_Kardex_Directo.DataSet1TableAdapters.CiclosEscolares
+        Me.CiclosEscolaresTableAdapter = New Inserta_Kardex_Directo.DataSet1TableAdapters.CiclosEscolaresTableAdapter
         Me.ModalidadPre_InscripcionesTableAdapter = New Inserta_Kardex_Directo.DataSet1TableAdapters.ModalidadPre_InscripcionesTableAdapter
         Me.CiclosPeriodosBindingSource = New System.Windows.Forms.BindingSource(Me.components)
         Me.CiclosPeriodosTableAdapter = New Inserta_Kardex_Directo.DataSet1TableAdapters.CiclosEscolares1TableAdapter

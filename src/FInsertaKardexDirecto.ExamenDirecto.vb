@@ -22,11 +22,11 @@ Partial Public Class FInsertaKardexDirecto
 
         If ValidarCalificacion(obj_tipo_validacion, calificacion.Trim, tipoRegistroKardex) Then
 
-            Dim ciclo_i As Boolean = False
-            Dim ds As DataSet = Consulta_Materia_Inscrita_PreInscrita_BD(clave_unica, clave_materia, plan, carrera, ciclo_i, generacion)
+            Dim errores As Boolean = False
+            Dim ds As DataSet = Consulta_Materia_Inscrita_PreInscrita_BD(clave_unica, clave_materia, plan, carrera, errores, generacion)
             If Not ds Is Nothing Then
-                ' The enrollment and course checks run only when ciclo_i is False after the query.
-                If ciclo_i = False Then
+                ' The enrollment and course checks run only when errores is False after the query.
+                If errores = False Then
 
                     Try
                         Dim texto As String = ""
@@ -119,14 +119,14 @@ Partial Public Class FInsertaKardexDirecto
     ''' The four revalidation modalities, arriving and departing, at either level, always require
     ''' letter grades. Every other modality keeps the validation type passed in.
     ''' </summary>
-    Private Function Regresa_Actualiza_Acepta_literalesxTipoModalidadPreinscripcion(ByVal tipo_modalidad As MODALIDADES, ByVal tipo_validadcion As TIPO_VALIDACION) As TIPO_VALIDACION
+    Private Function Regresa_Actualiza_Acepta_literalesxTipoModalidadPreinscripcion(ByVal tipo_modalidad As MODALIDADES, ByVal tipo_validacion As TIPO_VALIDACION) As TIPO_VALIDACION
         If tipo_modalidad = MODALIDADES.REVALIDACION_NIVEL_JALVIVIO_LLEGADA OrElse
                     tipo_modalidad = MODALIDADES.REVALIDACION_NIVEL_UNIVERSIDAD_EXTERNA_LLEGADA OrElse
                     tipo_modalidad = MODALIDADES.REVALIDACION_NIVEL_JALVIVIO_SALIDA OrElse
                     tipo_modalidad = MODALIDADES.REVALIDACION_NIVEL_UNIVERSIDAD_EXTERNA_SALIDA Then
             Return TIPO_VALIDACION.LETRAS
         End If
-        Return tipo_validadcion
+        Return tipo_validacion
     End Function
 
     'Form reemplaza a Dispose para limpiar la lista de componentes.

@@ -7,7 +7,7 @@ Imports Calcular_No_Oportunidad
 Partial Public Class FInsertaKardexDirecto
     Inherits System.Windows.Forms.Form
 
-#Region "Examenes Orinarios"
+#Region "Examenes Ordinarios"
 
     ''' <summary>
     ''' Refuses to insert an exam type when a later-ranked type is already recorded. The ranking is
@@ -521,15 +521,15 @@ Partial Public Class FInsertaKardexDirecto
     ''' already open, Open throws. That error is shown, and then the connection is closed in the
     ''' cleanup below. Returns Nothing on error or when no rows come back.
     ''' </summary>
-    Private Function Regresa_Claves_Ingles_BD(ByVal sqlconection As SqlClient.SqlConnection) As DataTable
+    Private Function Regresa_Claves_Ingles_BD(ByVal conexion As SqlClient.SqlConnection) As DataTable
 
         Dim DT As New DataTable
-        Dim SDA As New SqlClient.SqlDataAdapter("Regresa_Claves_Ingles", sqlconection)
+        Dim SDA As New SqlClient.SqlDataAdapter("Regresa_Claves_Ingles", conexion)
         SDA.SelectCommand.CommandType = CommandType.StoredProcedure
 
         Try
 
-            sqlconection.Open()
+            conexion.Open()
 
             SDA.Fill(DT)
 
@@ -544,7 +544,7 @@ Partial Public Class FInsertaKardexDirecto
 
 
                 'OK
-                sqlconection.Close()
+                conexion.Close()
                 Return DT
 
             End If
@@ -566,8 +566,8 @@ Partial Public Class FInsertaKardexDirecto
         End If
 
         ' Covers the error and empty paths, which leave the connection open.
-        If sqlconection.State = ConnectionState.Open Then
-            sqlconection.Close()
+        If conexion.State = ConnectionState.Open Then
+            conexion.Close()
 
         End If
         Return Nothing

@@ -243,12 +243,12 @@ Partial Public Class FInsertaKardexDirecto
     End Function
 
 
-    Private Function Existe_Tipo_Examen(ByVal DTKarex As DataTable, ByVal tipoExamen As TIPOEXAMENVAL, ByVal mes As Int16, ByVal ciclo As String, ByVal periodo As String)
+    Private Function Existe_Tipo_Examen(ByVal DTKardex As DataTable, ByVal tipoExamen As TIPOEXAMENVAL, ByVal mes As Int16, ByVal ciclo As String, ByVal periodo As String)
         'Verificar si el exámen existe en la tabla y
         'regresamos verdadero si ya existe un examen de ese mismo tipo, para que NO se inserte
         'REGUNLARIZAIONES: Son los únicos que pueden tener más de 1 asignado por cada materia. buscar en tabla que NO exista ya una regularización.
 
-        For Each fila As DataRow In DTKarex.Rows
+        For Each fila As DataRow In DTKardex.Rows
             Dim ciclo_kardex As String = fila("clave_ciclo_escolar")
             Dim periodo_kardex As String = fila("periodo")
 
@@ -258,15 +258,15 @@ Partial Public Class FInsertaKardexDirecto
             End If
             ' The stored code is read through TIPOEXAMEN but compared with TIPOEXAMENVAL by its
             ' number, so both enumerations must number the exam types alike.
-            Dim tipo_examen_Default As TIPOEXAMEN = fila("clave_tipo_examen")
+            Dim tipo_examen_kardex As TIPOEXAMEN = fila("clave_tipo_examen")
             Dim mesKardex As Int16 = fila("mesregularizacion")
             If tipoExamen <> TIPOEXAMENVAL.REGU Then
-                If tipo_examen_Default = tipoExamen Then
+                If tipo_examen_kardex = tipoExamen Then
                     Return True
                 End If
             Else
                 ''' Si el tipo de exámen es regularización compara si el mis nombres de regularización y mesen existen en la tabla
-                If tipo_examen_Default = tipoExamen Then
+                If tipo_examen_kardex = tipoExamen Then
                     If mesKardex = mes Then
                         Return True
                     End If

@@ -41,7 +41,7 @@ Partial Public Class FInsertaKardexDirecto
         NO_EXISTE = -1
 
         'TIPOS DE ACREDITACION 
-        NO_ESPECIFICAD0 = 0
+        NO_ESPECIFICADO = 0
         TERCERA_VEZ = 1
         CONDICIONADA = 2
         ADELANTADA = 3

@@ -114,7 +114,7 @@ Partial Public Class FInsertaKardexDirecto
         Next
         dv_calificaciones.DataSource = Datos.DataSource
     End Sub
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FInsertaKardexDirecto_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.TiposElectivaLibreTableAdapter.Fill(Me.DataSet1.TiposElectivaLibre)
         Me.ProfesoresTableAdapter.Fill(Me.DataSet1.Profesores)
         ' These fills filter by carrera, plan_estudios, areaEspecializacion and generacion, which

@@ -384,7 +384,7 @@ Module Calificaciones
         End Function
     End Structure
 
-    Friend Structure materias_revalidasdas_tmp
+    Friend Structure materias_revalidadas_tmp
         Public clave As String
         Public nombre As String
         Public Sub New(ByVal str_clave As String, ByVal str_nombre As String)
