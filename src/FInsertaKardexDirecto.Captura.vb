@@ -413,7 +413,7 @@ salir:
         ' Only digits and '.' are allowed. An empty string passes because the loop does not run.
         ' Any exception counts as not numeric.
         Try
-            For x As Int16 = 0 To CInt(calificacion.Length) - 1
+            For x As Int16 = 0 To calificacion.Length - 1
                 If Not Char.IsDigit(calificacion(x)) AndAlso CStr(calificacion(x)) <> "." Then
                     Return False
                 End If

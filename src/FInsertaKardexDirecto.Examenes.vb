@@ -209,8 +209,6 @@ Partial Public Class FInsertaKardexDirecto
 
         ' Requires a row matching both key and period. FirstOrDefault yields Nothing otherwise,
         ' and this access then throws.
-        Dim tmp_clave_ciclo_escolar As String = CType(row_fechas_iniciofin.Item("clave_ciclo_escolar"), String)
-        Dim tmp_periodo_ciclo_escolar As String = CType(row_fechas_iniciofin.Item("periodo"), String)
         Dim tmp_mes_inicio As String = CType(row_fechas_iniciofin.Item("mesInicio"), String)
         Dim tmp_mes_fin As String = CType(row_fechas_iniciofin.Item("mesFin"), String)
         Dim tmp_fecha_fin_cursos As Date = CType(row_fechas_iniciofin.Item("fin_cursos"), Date).Date
@@ -338,7 +336,6 @@ Partial Public Class FInsertaKardexDirecto
                                              ByVal numero_oportunidad As Int16, _
                                              ByVal tipo_modalidad As Int16) As Boolean
 
-        Dim tmp_seguimiento As Boolean = False
         Dim tmp_aprueba As Boolean = False
 
         If DT_Kardex Is Nothing OrElse DT_Kardex.Rows.Count <= 0 Then Return False
@@ -352,14 +349,12 @@ Partial Public Class FInsertaKardexDirecto
 
                 If DT_Kardex.Rows(i).Item("id_tipo_modalidad") <> tipo_modalidad Then
                     'La seleccionada es regular y existe un examen en extemporanea
-                    tmp_seguimiento = True
                     If DT_Kardex.Rows(i).Item("clave_tipo_examen") = EXAMENES.ORD Then
                         If DT_Kardex.Rows(i).Item("estado_materia") = "A"c Then Return False
                         tmp_aprueba = True
                     End If
                 Else
                     'Si existe un registro con el mismo tipo de modalidad
-                    tmp_seguimiento = False
                     If DT_Kardex.Rows(i).Item("clave_tipo_examen") = EXAMENES.ORD Then
                         If DT_Kardex.Rows(i).Item("estado_materia") = "A"c Then Return False
                         tmp_aprueba = True
@@ -388,7 +383,6 @@ Partial Public Class FInsertaKardexDirecto
                                                    ByVal periodo As String, _
                                                    ByVal numero_oportunidad As Int16, _
                                                    ByVal tipo_modalidad As Int16) As Boolean
-        Dim tmp_seguimiento As Boolean = False
         Dim tmp_aprueba As Boolean = False
 
         If DT_Kardex Is Nothing OrElse DT_Kardex.Rows.Count <= 0 Then Return False
@@ -402,7 +396,6 @@ Partial Public Class FInsertaKardexDirecto
 
                 If DT_Kardex.Rows(i).Item("id_tipo_modalidad") <> tipo_modalidad Then
                     'La seleccionada es regular y existe un examen en extemporanea
-                    tmp_seguimiento = True
                     If DT_Kardex.Rows(i).Item("clave_tipo_examen") = EXAMENES.ORD Then
                         If DT_Kardex.Rows(i).Item("estado_materia") = "A"c Then Return False
 
@@ -421,7 +414,6 @@ Partial Public Class FInsertaKardexDirecto
                     End If
                 Else
                     'Si existe un registro con el mismo tipo de modalidad
-                    tmp_seguimiento = False
                     If DT_Kardex.Rows(i).Item("clave_tipo_examen") = EXAMENES.ORD Then
                         If DT_Kardex.Rows(i).Item("estado_materia") = "A"c Then Return False
 
@@ -462,7 +454,6 @@ Partial Public Class FInsertaKardexDirecto
                                                 ByVal periodo As String, _
                                                 ByVal numero_oportunidad As Int16, _
                                                 ByVal tipo_modalidad As Int16) As Boolean
-        Dim tmp_seguimiento As Boolean = False
         Dim tmp_aprueba As Boolean = False
 
         If DT_Kardex Is Nothing OrElse DT_Kardex.Rows.Count <= 0 Then Return False
@@ -476,7 +467,6 @@ Partial Public Class FInsertaKardexDirecto
 
                 If DT_Kardex.Rows(i).Item("id_tipo_modalidad") <> tipo_modalidad Then
                     'La seleccionada es regular y existe un examen en extemporanea
-                    tmp_seguimiento = True
                     If DT_Kardex.Rows(i).Item("clave_tipo_examen") = EXAMENES.EXTRA Then
                         If DT_Kardex.Rows(i).Item("estado_materia") = "A"c Then Return False
                         If CType(DT_Kardex.Rows(i).Item("calificacion"), String).Trim() = "SD" Then
@@ -491,7 +481,6 @@ Partial Public Class FInsertaKardexDirecto
                     End If
                 Else
                     'Si existe un registro con el mismo tipo de modalidad
-                    tmp_seguimiento = False
                     If DT_Kardex.Rows(i).Item("clave_tipo_examen") = EXAMENES.EXTRA Then
                         If DT_Kardex.Rows(i).Item("estado_materia") = "A"c Then Return False
 
@@ -528,7 +517,6 @@ Partial Public Class FInsertaKardexDirecto
                                                 ByVal periodo As String, _
                                                 ByVal numero_oportunidad As Int16, _
                                                 ByVal tipo_modalidad As Int16) As Boolean
-        Dim tmp_seguimiento As Boolean = False
         Dim tmp_aprueba As Boolean = False
 
         If DT_Kardex Is Nothing OrElse DT_Kardex.Rows.Count <= 0 Then Return False
@@ -541,7 +529,6 @@ Partial Public Class FInsertaKardexDirecto
 
                 If DT_Kardex.Rows(i).Item("id_tipo_modalidad") <> tipo_modalidad Then
                     'La seleccionada es regular y existe un examen en extemporanea
-                    tmp_seguimiento = True
                     If DT_Kardex.Rows(i).Item("clave_tipo_examen") = EXAMENES.ORD Then
                         If DT_Kardex.Rows(i).Item("estado_materia") = "A"c Then Return False
 
@@ -561,7 +548,6 @@ Partial Public Class FInsertaKardexDirecto
                     End If
                 Else
                     'Si existe un registro con el mismo tipo de modalidad
-                    tmp_seguimiento = False
                     If DT_Kardex.Rows(i).Item("clave_tipo_examen") = EXAMENES.ORD Then
                         If DT_Kardex.Rows(i).Item("estado_materia") = "A"c Then Return False
 

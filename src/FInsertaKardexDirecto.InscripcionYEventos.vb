@@ -47,7 +47,7 @@ Partial Public Class FInsertaKardexDirecto
                 Return -1
             End If
             If ds.Tables(0) IsNot Nothing AndAlso ds.Tables(0).Rows.Count > 0 Then
-                For i As Short = 0 To CShort(ds.Tables(0).Rows.Count - 1)
+                For i As Short = 0 To ds.Tables(0).Rows.Count - 1
                     ' A row matches when any of the three key columns equals the subject. Each
                     ' DBNull test comes first so AndAlso skips the late-bound comparison on null
                     ' columns.
@@ -73,7 +73,7 @@ Partial Public Class FInsertaKardexDirecto
             ' Indexing Tables(1) and later Tables(3) needs the procedure to return that many
             ' result sets. A missing one throws, and the Catch turns that into -1.
             If ds.Tables(1) IsNot Nothing AndAlso ds.Tables(1).Rows.Count > 0 Then
-                For j As Short = 0 To CShort(ds.Tables(1).Rows.Count - 1)
+                For j As Short = 0 To ds.Tables(1).Rows.Count - 1
                     If (ds.Tables(1).Rows(j)("clave_materia_insertar") IsNot DBNull.Value AndAlso ds.Tables(1).Rows(j)("clave_materia_insertar") = cve_materia) OrElse _
                        (ds.Tables(1).Rows(j)("clave_materia_revalidada") IsNot DBNull.Value AndAlso ds.Tables(1).Rows(j)("clave_materia_revalidada") = cve_materia) OrElse _
                        (ds.Tables(1).Rows(j)("clave_materia_intermedia") IsNot DBNull.Value AndAlso ds.Tables(1).Rows(j)("clave_materia_intermedia") = cve_materia) Then
@@ -155,7 +155,7 @@ Partial Public Class FInsertaKardexDirecto
     ''' </summary>
     Private Function Regresa_TipoModalidad(ByVal id_tipo_electiva As Short, ByVal DS As DataSet) As String
         If DS.Tables(3) IsNot Nothing AndAlso DS.Tables(3).Rows.Count > 0 Then
-            For i As Short = 0 To CShort(DS.Tables(3).Rows.Count - 1)
+            For i As Short = 0 To DS.Tables(3).Rows.Count - 1
                 If id_tipo_electiva = DS.Tables(3).Rows(i)("id_tipo_electiva") Then
                     Return CStr(DS.Tables(3).Rows(i)("nombre"))
                 End If
@@ -244,7 +244,7 @@ Partial Public Class FInsertaKardexDirecto
     Private Sub cb_ciclo_periodo_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cb_ciclo_periodo.SelectedValueChanged
         If Not CType(sender, ComboBox).SelectedIndex = -1 Then
             If Me.DataSet1.CiclosEscolares1 IsNot Nothing Then
-                For i As Short = 0 To CShort(Me.DataSet1.CiclosEscolares1.Rows.Count - 1)
+                For i As Short = 0 To Me.DataSet1.CiclosEscolares1.Rows.Count - 1
                     ' The combo value has the form "clave - periodo", with spaces around the dash,
                     ' for example "12 - 3". It must match this format exactly, or the months label
                     ' is not updated.

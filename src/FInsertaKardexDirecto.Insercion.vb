@@ -6,7 +6,6 @@ Partial Public Class FInsertaKardexDirecto
     Inherits System.Windows.Forms.Form
 
     Private Sub Agregar_Datos_TextBox_Tipo_Examen(ByRef combo_box As ComboBox, ByVal taller As Boolean, ByVal aceptaLiterales As Boolean)
-        Dim datos As DataTable = Nothing
         Dim bs As BindingSource = Nothing
 
         bs = combo_box.DataSource
@@ -50,7 +49,6 @@ Partial Public Class FInsertaKardexDirecto
     End Function
 
     Private Sub Agregar_Datos_TextBox_Profesor(ByRef combo_box As ComboBox)
-        Dim datos As DataTable = Nothing
         Dim bs As BindingSource = Nothing
 
         bs = combo_box.DataSource
@@ -73,7 +71,6 @@ Partial Public Class FInsertaKardexDirecto
     End Sub
 
     Private Sub Agregar_Datos_TextBox_CicloPeriodo(ByRef combo_box As ComboBox)
-        Dim datos As DataTable = Nothing
         Dim bs As BindingSource = Nothing
 
         bs = combo_box.DataSource
@@ -98,12 +95,7 @@ Partial Public Class FInsertaKardexDirecto
     End Sub
 
     Private Sub b_insertar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles b_insertar.Click
-        Dim pass_insertar As Int16 = 0
-        Dim DirectivoPuedeIntervenir As Int16 = 0
-        Dim suceso_subsecuente As Int16 = 0
-        Dim es_oportunidad_vencida As Int16 = 0
         Dim tipo_val As TIPO_VALIDACION
-        Dim no_oportunidad As Int16 = 0
         Dim msg_error As String = ""
 
         Try
@@ -320,7 +312,7 @@ Partial Public Class FInsertaKardexDirecto
                 cmd.Parameters.AddWithValue("@clave_unica", clave_unica)
                 cmd.Parameters.AddWithValue("@cadena_autorizo", observaciones)
                 conexion.Open()
-                Dim filas As Object = cmd.ExecuteNonQuery()
+                Dim filas As Integer = cmd.ExecuteNonQuery()
                 ' Zero affected rows counts as failure. So does -1, which ExecuteNonQuery returns
                 ' when the procedure suppresses row counts.
                 If filas > 0 Then
@@ -423,7 +415,7 @@ Partial Public Class FInsertaKardexDirecto
                 Dim anchoMaximoTexto As Integer = 0
                 If col.Name = "profesor" Then
                     ' Profesor always weighs 60, whatever its text length.
-                    anchoMaximoTexto = Math.Max(0, 60)
+                    anchoMaximoTexto = 60
                 Else
                     'Calcular cual es el texto mas largo que hay dentro de la columna
                     For Each row As DataGridViewRow In dv_calificaciones.Rows

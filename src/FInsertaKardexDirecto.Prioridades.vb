@@ -296,10 +296,9 @@ Partial Public Class FInsertaKardexDirecto
                         nuevo_renglon.Cells(indice_columnas_examenes + 7).Value = row_KAR(i).Item("calificacion")
                     End If
 
-                    ' This parses as Not ((profesor Is DBNull.Value) = True). A non-null name is
-                    ' used, and a null one gets the placeholder. Either way, only the first value
-                    ' is kept.
-                    If Not row_KAR(i).Item("profesor") Is DBNull.Value = True Then
+                    ' A non-null name is used, and a null one gets the placeholder. Either way, only the
+                    ' first value is kept.
+                    If Not row_KAR(i).Item("profesor") Is DBNull.Value Then
                         If nuevo_renglon.Cells(indice_columnas_examenes + 10 + 2).Value Is Nothing Then
                             nuevo_renglon.Cells(indice_columnas_examenes + 10 + 2).Value = row_KAR(i).Item("profesor")
                         End If
@@ -464,7 +463,7 @@ Partial Public Class FInsertaKardexDirecto
 
                                 End If
 
-                                If Not row_KAR(y).Item("profesor") Is DBNull.Value = True Then
+                                If Not row_KAR(y).Item("profesor") Is DBNull.Value Then
                                     If nuevo_renglon.Cells(indice_renglon_examenes + 10 + 2).Value Is Nothing Then
                                         ' The " ( CS )" suffix tells these names apart from the
                                         ' ones set by Crea_Renglones_Calificaciones.

@@ -13,10 +13,7 @@ Partial Public Class FInsertaKardexDirecto
     ''' </summary>
     Private Function RegresaMes(ByVal mes As String) As Int16
 
-        Dim key As String
-
-        key = mes.ToLower
-        Select Case key
+        Select Case mes.ToLower
             Case "enero"
                 Return 1
             Case "febrero"
@@ -96,7 +93,7 @@ Partial Public Class FInsertaKardexDirecto
 
     ''' <summary>
     ''' The first cell of the first row is the answer; no rows or an exception fall through to
-    ''' Return False, which becomes 0, so 0 means both a negative answer and a failure.
+    ''' Return 0, so 0 means both a negative answer and a failure.
     ''' </summary>
     Protected Function Verificar_RegusxCarrera_BD(ByVal plan As Int16, ByVal carrera As String) As Int16
         Dim adapter As New SqlDataAdapter("Verificar_RegusxCarrera", sqlconexion)
@@ -126,7 +123,7 @@ Partial Public Class FInsertaKardexDirecto
         ' connection has to be closed before the next Open can succeed.
         If sqlconexion.State = ConnectionState.Open Then sqlconexion.Close()
         adapter.Dispose()
-        Return False
+        Return 0
     End Function
 
     ''' <summary>

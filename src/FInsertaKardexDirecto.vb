@@ -198,7 +198,6 @@ Partial Public Class FInsertaKardexDirecto
     End Sub
     Private Sub Agregar_Datos_TextBox_ModalidadInscripcion(ByRef combo_box As ComboBox)
         Dim b_s As BindingSource = Nothing
-        Dim Datos As DataTable = Nothing
         ' The combo must be bound to a BindingSource whose DataSource is a DataSet; anything else
         ' fails in these conversions.
         b_s = CType(combo_box.DataSource, BindingSource)

@@ -64,11 +64,9 @@ Module Calificaciones
         Dim rpe_profesor As String = ""
 
         'Inicializa las calificaciones por parcial
-        Dim i, k As Int16
+        Dim i As Int16
 
-        ' k is never assigned, so the scan always starts at row 0 of the partials table.
-        i = k
-        For i = k To dataset_calificaciones_ins.Tables(0).Rows.Count() - 1
+        For i = 0 To dataset_calificaciones_ins.Tables(0).Rows.Count() - 1
             If dataset_calificaciones_ins.Tables(0).Rows(i).Item("clave_materia") = clave_materia AndAlso dataset_calificaciones_ins.Tables(0).Rows(i).Item("clave_ciclo_escolar") = ciclo AndAlso dataset_calificaciones_ins.Tables(0).Rows(i).Item("periodo") = periodo Then
                 Crea_Renglon_calificaciones_AlumnosParciales.Cells(0).Value = CStr(dataset_calificaciones_ins.Tables(0).Rows(i).Item("clave_materia"))
                 Crea_Renglon_calificaciones_AlumnosParciales.Cells(1).Value = CStr(dataset_calificaciones_ins.Tables(0).Rows(i).Item("materia"))
@@ -313,7 +311,6 @@ Module Calificaciones
 
     Private Function Busca_IndiceColumna(ByVal parcialesxmateria As Int16, ByVal columna As COL) As Int16
         Dim i As Int16
-        Busca_IndiceColumna = 0
         ' Columns 0 and 1 hold the subject key and name, and the partial columns follow, so the
         ' exam columns start at 2 + parcialesxmateria. With 6 partials, ordinario is cell 8, rpe
         ' is cell 16 and modalidad is cell 18, so the grid needs at least 19 columns. Zero or a
