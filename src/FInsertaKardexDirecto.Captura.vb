@@ -193,8 +193,8 @@ salir:
             End If
         End If
         If Me.cb_tipo_examen.SelectedValue IsNot Nothing AndAlso Me.cb_tipo_examen.SelectedValue <> -1 Then
-            ' Exam type 4 is the only one that requires a month.
-            If Me.cb_tipo_examen.SelectedValue = 4 AndAlso (Me.cb_mes.Text Is Nothing OrElse Me.cb_mes.Text = "") Then
+            ' REGU is the only exam type that requires a month.
+            If Me.cb_tipo_examen.SelectedValue = TIPOEXAMENVAL.REGU AndAlso (Me.cb_mes.Text Is Nothing OrElse Me.cb_mes.Text = "") Then
                 MessageBox.Show("Es necesario que seleccione el MES", "AVISO", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Me.cb_mes.Focus()
                 Me.cb_mes.SelectAll()

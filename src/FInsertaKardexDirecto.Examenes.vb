@@ -161,19 +161,19 @@ Partial Public Class FInsertaKardexDirecto
                                          ByRef tmp_num_regus As Int16) As N_EXAMENES
 
         Select Case tipo_examen
-            Case 1
+            Case TEXAMEN.ORDINARIO
                 num_examenes.ordinarios += 1
                 tmp_tipo_examen = TEXAMEN.ORDINARIO
                 tmp_num_ordinarios += 1
-            Case 2
+            Case TEXAMEN.EXTRA
                 num_examenes.extras += 1
                 tmp_tipo_examen = TEXAMEN.EXTRA
                 tmp_num_extras += 1
-            Case 3
+            Case TEXAMEN.TITULO
                 num_examenes.titulos += 1
                 tmp_tipo_examen = TEXAMEN.TITULO
                 tmp_num_titulos += 1
-            Case 4
+            Case TEXAMEN.REGU
                 num_examenes.regularizaciones += 1
                 tmp_tipo_examen = TEXAMEN.REGU
                 tmp_num_regus += 1
@@ -284,22 +284,22 @@ Partial Public Class FInsertaKardexDirecto
         If col = 5 Then
             If Not obj.Cells.Item(5).Value Is Nothing AndAlso Not obj.Cells(5).Value Is DBNull.Value Then
                 tb_calificacion.Text = CType(obj.Cells(5).Value, String)
-                examen = 1
+                examen = TEXAMEN.ORDINARIO
             End If
         ElseIf col = 6 Then
             If Not obj.Cells.Item(6).Value Is Nothing AndAlso Not obj.Cells(6).Value Is DBNull.Value Then
                 tb_calificacion.Text = CType(obj.Cells(6).Value, String)
-                examen = 2
+                examen = TEXAMEN.EXTRA
             End If
         ElseIf col = 7 Then
             If Not obj.Cells.Item(7).Value Is Nothing AndAlso Not obj.Cells(7).Value Is DBNull.Value Then
                 tb_calificacion.Text = CType(obj.Cells(7).Value, String)
-                examen = 3
+                examen = TEXAMEN.TITULO
             End If
         ElseIf col = 8 Then
             If Not obj.Cells.Item(8).Value Is Nothing AndAlso Not obj.Cells(8).Value Is DBNull.Value Then
                 tb_calificacion.Text = CType(obj.Cells(8).Value, String)
-                examen = 4
+                examen = TEXAMEN.REGU
             End If
         End If
 

@@ -191,9 +191,9 @@ Partial Public Class FInsertaKardexDirecto
         ' Nothing or -1 means no real selection yet, for example while the combo is binding, and
         ' is ignored.
         If CType(sender, ComboBox).SelectedValue IsNot Nothing AndAlso CType(sender, ComboBox).SelectedValue <> -1 Then
-            ' Only exam type value 4 shows the month fields; any other valid value hides them. The
+            ' Only REGU shows the month fields; any other valid value hides them. The
             ' panel is then re-laid out.
-            If CType(sender, ComboBox).SelectedValue = 4 Then mostrar = True
+            If CType(sender, ComboBox).SelectedValue = TIPOEXAMENVAL.REGU Then mostrar = True
             lab_mes.Visible = mostrar
             lab_mes.Refresh()
             cb_mes.Visible = mostrar
@@ -207,9 +207,9 @@ Partial Public Class FInsertaKardexDirecto
     End Sub
 
     Private Sub cb_tipo_examen_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cb_tipo_examen.KeyDown
-        ' KeyValue 13 is Enter. The Enter chain is exam type, term, teacher, grade, entry type,
+        ' The Enter chain is exam type, term, teacher, grade, entry type,
         ' date. Separately, month goes to modality and then to the insert button.
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             CType(sender, ComboBox).BackColor = Color.White
             CType(sender, ComboBox).SelectionLength = 0
             ' LightYellow marks the active field, and each Leave handler sets it back to White.
@@ -267,7 +267,7 @@ Partial Public Class FInsertaKardexDirecto
     End Sub
 
     Private Sub cb_ciclo_periodo_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cb_ciclo_periodo.KeyDown
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             CType(sender, ComboBox).BackColor = Color.White
             CType(sender, ComboBox).SelectionLength = 0
             cb_profesor.BackColor = Color.LightYellow
@@ -301,7 +301,7 @@ Partial Public Class FInsertaKardexDirecto
     End Sub
 
     Private Sub cb_profesor_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cb_profesor.KeyDown
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             CType(sender, ComboBox).BackColor = Color.White
             CType(sender, ComboBox).SelectionLength = 0
             tb_calificacion.BackColor = Color.LightYellow
@@ -373,7 +373,7 @@ Partial Public Class FInsertaKardexDirecto
     Private Sub tb_calificacion_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tb_calificacion.KeyDown
         ' Moving focus away fires the grade's Leave handler, so the grade is validated before
         ' entry type gets focus.
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             CType(sender, TextBox).BackColor = Color.White
             cb_tipo_ingreso.BackColor = Color.LightYellow
             cb_tipo_ingreso.SelectAll()
@@ -390,7 +390,7 @@ Partial Public Class FInsertaKardexDirecto
     End Sub
 
     Private Sub cb_tipo_ingreso_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cb_tipo_ingreso.KeyDown
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             CType(sender, ComboBox).BackColor = Color.White
             CType(sender, ComboBox).SelectionLength = 0
             dtp_fecha.BackColor = Color.LightYellow
@@ -424,7 +424,7 @@ Partial Public Class FInsertaKardexDirecto
     End Sub
 
     Private Sub cb_mes_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cb_mes.KeyDown
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             CType(sender, ComboBox).BackColor = Color.White
             CType(sender, ComboBox).SelectionLength = 0
             cbTipoModalidad.BackColor = Color.LightYellow
@@ -458,7 +458,7 @@ Partial Public Class FInsertaKardexDirecto
     End Sub
 
     Private Sub cbTipoModalidad_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cbTipoModalidad.KeyDown
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             CType(sender, ComboBox).BackColor = Color.White
             CType(sender, ComboBox).SelectionLength = 0
             b_insertar.Select()

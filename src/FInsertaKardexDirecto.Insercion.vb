@@ -127,7 +127,7 @@ Partial Public Class FInsertaKardexDirecto
                     'validaciones de PRIORIDAD de la fecha del tipo de examen
                     If Verificar_Prioridad_FechaExamen(clave_unica, cb_tipo_examen.SelectedValue, ciclo_escolar, periodo, cve_materia, carrera, plan_estudios, dtp_fecha.Value.ToShortDateString, generacion, dtkardex, materiaRegular_Extraordinario) Then
                         'validaciones de repeticion del tipo de examen
-                        If Validar_TipoExamen_Insertar(clave_unica, cve_materia, plan_estudios, carrera, ciclo_escolar, periodo, cb_tipo_examen.SelectedValue, IIf(cb_tipo_examen.SelectedValue <> 4, 0, RegresaMes(cb_mes.Text)), generacion, dtkardex) Then
+                        If Validar_TipoExamen_Insertar(clave_unica, cve_materia, plan_estudios, carrera, ciclo_escolar, periodo, cb_tipo_examen.SelectedValue, IIf(cb_tipo_examen.SelectedValue <> TIPOEXAMENVAL.REGU, 0, RegresaMes(cb_mes.Text)), generacion, dtkardex) Then
 
                             Dim noOportunidad1 As Int16 = 0
                             Dim noOportunidad2 As Int16 = 0
@@ -139,10 +139,10 @@ Partial Public Class FInsertaKardexDirecto
                                 Exit Sub
                             End If
 
-                            ' Type 4 is the only type that carries a month and is capped by the
+                            ' REGU is the only type that carries a month and is capped by the
                             ' career's number of regularization attempts. An attempt number above
                             ' that cap stops before anything is inserted.
-                            If (cb_tipo_examen.SelectedValue = 4) Then
+                            If (cb_tipo_examen.SelectedValue = TIPOEXAMENVAL.REGU) Then
                                 Dim noRegus = Verificar_RegusxCarrera_BD(plan_estudios, carrera)
                                 If (noOportunidad1 > noRegus) Then
                                     MessageBox.Show("Solamente tienes: " + noRegus.ToString() + ". no es posible insertar esta calificación en oportunidad: " + noOportunidad1.ToString(), "AVISO", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -184,7 +184,7 @@ Partial Public Class FInsertaKardexDirecto
 
         Dim ciclo_escolar As String = CStr(cb_ciclo_periodo.SelectedValue).Substring(0, CStr(cb_ciclo_periodo.SelectedValue).LastIndexOf("-") - 1)
         Dim periodo As String = CStr(cb_ciclo_periodo.SelectedValue).Substring(CStr(cb_ciclo_periodo.SelectedValue).LastIndexOf("-") + 2, 2)
-        Dim mes As Int16 = IIf(tipoExamen <> 4, 0, RegresaMes(cb_mes.Text))
+        Dim mes As Int16 = IIf(tipoExamen <> TIPOEXAMENVAL.REGU, 0, RegresaMes(cb_mes.Text))
         Dim edoMateria As Char = Regresa_EdoMateriaxCalificacion(tb_calificacion.Text, clave_grado)
 
         Dim resultado As INSERTO = Inserta_Kardex_BD(calificacion, ciclo_escolar, periodo, tipoExamen, cb_profesor.SelectedValue, dtp_fecha.Value.ToShortDateString, noOportunidad, msg_error, edoMateria, 0, mes, 0, cb_tipo_ingreso.SelectedValue)

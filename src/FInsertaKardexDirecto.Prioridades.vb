@@ -288,11 +288,11 @@ Partial Public Class FInsertaKardexDirecto
 
                     ' Only types 1 to 3 are placed. REGU and PASANTIA grades are not shown in this
                     ' row.
-                    If row_KAR(i).Item("clave_tipo_examen") = 1 Then
+                    If row_KAR(i).Item("clave_tipo_examen") = TIPOEXAMENVAL.ORDINARIO Then
                         nuevo_renglon.Cells(indice_columnas_examenes + 5).Value = row_KAR(i).Item("calificacion")
-                    ElseIf row_KAR(i).Item("clave_tipo_examen") = 2 Then
+                    ElseIf row_KAR(i).Item("clave_tipo_examen") = TIPOEXAMENVAL.EXTRA Then
                         nuevo_renglon.Cells(indice_columnas_examenes + 6).Value = row_KAR(i).Item("calificacion")
-                    ElseIf row_KAR(i).Item("clave_tipo_examen") = 3 Then
+                    ElseIf row_KAR(i).Item("clave_tipo_examen") = TIPOEXAMENVAL.TITULO Then
                         nuevo_renglon.Cells(indice_columnas_examenes + 7).Value = row_KAR(i).Item("calificacion")
                     End If
 
@@ -347,28 +347,28 @@ Partial Public Class FInsertaKardexDirecto
         If Not obj.Cells(indice + 5).Value Is Nothing Then
             ' True when the grid row already holds a grade in the column for this kardex exam
             ' type. A type that matches while its cell is empty falls through to the next check.
-            If foundRows_KAR("clave_tipo_examen") = 1 Then
+            If foundRows_KAR("clave_tipo_examen") = TIPOEXAMENVAL.ORDINARIO Then
                 Return True
             End If
         End If
 
         'EXAMEN EXTRAORDINARIO
         If Not obj.Cells(indice + 6).Value Is Nothing Then
-            If foundRows_KAR("clave_tipo_examen") = 2 Then
+            If foundRows_KAR("clave_tipo_examen") = TIPOEXAMENVAL.EXTRA Then
                 Return True
             End If
         End If
 
         'EXAMEN TITULO
         If Not obj.Cells(indice + 7).Value Is Nothing Then
-            If foundRows_KAR("clave_tipo_examen") = 3 Then
+            If foundRows_KAR("clave_tipo_examen") = TIPOEXAMENVAL.TITULO Then
                 Return True
             End If
         End If
 
         'EXAMEN REGULARIZACIÓN
         If Not obj.Cells(indice + 8).Value Is Nothing Then
-            If foundRows_KAR("clave_tipo_examen") = 4 Then
+            If foundRows_KAR("clave_tipo_examen") = TIPOEXAMENVAL.REGU Then
                 ' REGU and PASANTIA also require mesregularizacion to equal cell indice+15.
                 ' Otherwise they count as not present.
                 If foundRows_KAR("mesregularizacion") = obj.Cells(indice + 15).Value Then
@@ -379,7 +379,7 @@ Partial Public Class FInsertaKardexDirecto
 
         'EXAMEN PASANTIA
         If Not obj.Cells(indice + 9).Value Is Nothing Then
-            If foundRows_KAR("clave_tipo_examen") = 5 Then
+            If foundRows_KAR("clave_tipo_examen") = TIPOEXAMENVAL.PASANTIA Then
                 If foundRows_KAR("mesregularizacion") = obj.Cells(indice + 15).Value Then
                     Return True
                 End If
@@ -399,15 +399,15 @@ Partial Public Class FInsertaKardexDirecto
     ''' </summary>
     Private Function Regresa_Indice_Examen(ByVal clave_tipo_examen As Short) As Short
         Select Case clave_tipo_examen
-            Case 1
+            Case TIPOEXAMENVAL.ORDINARIO
                 Return 5
-            Case 2
+            Case TIPOEXAMENVAL.EXTRA
                 Return 6
-            Case 3
+            Case TIPOEXAMENVAL.TITULO
                 Return 7
-            Case 4
+            Case TIPOEXAMENVAL.REGU
                 Return 8
-            Case 5
+            Case TIPOEXAMENVAL.PASANTIA
                 Return 9
             Case Else
                 Return -1
@@ -450,13 +450,13 @@ Partial Public Class FInsertaKardexDirecto
                                 nuevo_renglon.Cells(1).Value = row_KAR(y).Item("materia_insertar")
 
                                 'ORDINARIOS
-                                If row_KAR(y).Item("clave_tipo_examen") = 1 Then
+                                If row_KAR(y).Item("clave_tipo_examen") = TIPOEXAMENVAL.ORDINARIO Then
 
                                     'EXTRAORDINARIOS
-                                ElseIf row_KAR(y).Item("clave_tipo_examen") = 2 Then
+                                ElseIf row_KAR(y).Item("clave_tipo_examen") = TIPOEXAMENVAL.EXTRA Then
 
                                     'TITULO
-                                ElseIf row_KAR(y).Item("clave_tipo_examen") = 3 Then
+                                ElseIf row_KAR(y).Item("clave_tipo_examen") = TIPOEXAMENVAL.TITULO Then
                                     ' Only TITULO writes a grade here. Types 1 and 2 still mark
                                     ' the row as found but leave their cells empty.
                                     nuevo_renglon.Cells(indice_renglon_examenes + 7).Value = row_KAR(y).Item("calificacion")

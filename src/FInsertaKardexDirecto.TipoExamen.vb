@@ -47,7 +47,7 @@ Partial Public Class FInsertaKardexDirecto
     Private Sub tb_calificacion_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles tb_calificacion.KeyPress
 
         ' Validation runs only when Enter is pressed; other keys reach the box untouched.
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ControlChars.Cr Then
             Dim Valida As New Validar
             Dim comunes As New Comunes
 
@@ -152,7 +152,7 @@ Partial Public Class FInsertaKardexDirecto
                                 Return True
                             End If
                         Else '' aqui no tiene registrado ordianrio, pero si desea insertar un extra
-                            If MessageBox.Show("No tiene Registrada calificación de ORDINARIO" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "¿Desea registrar el EXTRAORDINARIO, aún así ?", "PREGUNTA", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
+                            If MessageBox.Show("No tiene Registrada calificación de ORDINARIO" & vbCrLf & vbCrLf & "¿Desea registrar el EXTRAORDINARIO, aún así ?", "PREGUNTA", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
                                 Return True
                             End If
                         End If
@@ -168,7 +168,7 @@ Partial Public Class FInsertaKardexDirecto
                         ' test nor the next holds, so the user is still asked to confirm the title
                         ' after the refusal message.
                         If Existe_Tipo_Examen(DT, TIPOEXAMENVAL.EXTRA, 0, ciclo, periodo) = False AndAlso Existe_Tipo_Examen(DT, TIPOEXAMENVAL.ORDINARIO, 0, ciclo, periodo) = False Then
-                            If MessageBox.Show("No tiene Registrada calificación de EXTRAORDINARIO ni ORDINARIO" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "¿ Desea registrar el TÍTULO, aún así ?", "PREGUNTA", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
+                            If MessageBox.Show("No tiene Registrada calificación de EXTRAORDINARIO ni ORDINARIO" & vbCrLf & vbCrLf & "¿ Desea registrar el TÍTULO, aún así ?", "PREGUNTA", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
                                 Return True
                             End If
                         ElseIf Existe_Tipo_Examen(DT, TIPOEXAMENVAL.EXTRA, 0, ciclo, periodo) = False AndAlso Existe_Tipo_Examen(DT, TIPOEXAMENVAL.ORDINARIO, 0, ciclo, periodo) = True Then
@@ -178,11 +178,11 @@ Partial Public Class FInsertaKardexDirecto
                             If Valida_Calificacion_Insertar(DT, TIPOEXAMENVAL.ORDINARIO, TIPOEXAMENVAL.ORDINARIO, clave_grado) = True Then
                                 Return True
                             End If
-                            If MessageBox.Show("La califcación para TITULO no es válida" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "¿ Desea registrar el TÍTULO, aún así ?", "PREGUNTA", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
+                            If MessageBox.Show("La califcación para TITULO no es válida" & vbCrLf & vbCrLf & "¿ Desea registrar el TÍTULO, aún así ?", "PREGUNTA", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
                                 Return True
                             End If
                         Else
-                            If MessageBox.Show("No tiene Registrada calificación de EXTRAORDINARIO ni ORDINARIO" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "¿ Desea registrar el TÍTULO, aún así ?", "PREGUNTA", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
+                            If MessageBox.Show("No tiene Registrada calificación de EXTRAORDINARIO ni ORDINARIO" & vbCrLf & vbCrLf & "¿ Desea registrar el TÍTULO, aún así ?", "PREGUNTA", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
                                 Return True
                             End If
                         End If
@@ -218,15 +218,15 @@ Partial Public Class FInsertaKardexDirecto
                 Case TIPOEXAMENVAL.ORDINARIO
                     Return True
                 Case TIPOEXAMENVAL.EXTRA
-                    If MessageBox.Show("No tiene Registrada calificación de ORDINARIO" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "¿Desea registrar el EXTRAORDINARIO, aún así ?", "PREGUNTA", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
+                    If MessageBox.Show("No tiene Registrada calificación de ORDINARIO" & vbCrLf & vbCrLf & "¿Desea registrar el EXTRAORDINARIO, aún así ?", "PREGUNTA", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
                         Return True
                     End If
                 Case TIPOEXAMENVAL.TITULO
-                    If MessageBox.Show("No tiene Registrada calificación de ORDINARIO ni EXTRAORDINARIO" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "¿Desea registrar el TÍTULO, aún así ?", "PREGUNTA", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
+                    If MessageBox.Show("No tiene Registrada calificación de ORDINARIO ni EXTRAORDINARIO" & vbCrLf & vbCrLf & "¿Desea registrar el TÍTULO, aún así ?", "PREGUNTA", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
                         Return True
                     End If
                 Case TIPOEXAMENVAL.REGU
-                    MessageBox.Show("Tipo de exámen no válido. debe tener registrado algun otro exámen, para registrar un REGULARIZACIÓN." & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "Puede intentar registrar un exámen de PASANTIA.", "AVISO", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageBox.Show("Tipo de exámen no válido. debe tener registrado algun otro exámen, para registrar un REGULARIZACIÓN." & vbCrLf & vbCrLf & "Puede intentar registrar un exámen de PASANTIA.", "AVISO", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 ' TODAVIA EXISTEN DEPTOS QUE REGISTRAN TODOS LOS EXAMENES EN CONJUNTO
                 Case Else
                     Return True
