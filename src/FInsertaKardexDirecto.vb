@@ -63,7 +63,6 @@ Partial Public Class FInsertaKardexDirecto
         plan_estudios = plan_estudios1
         clave_unica = clave_unica1
         modifico = modifico1
-        My.Settings.ChangeConnectionString = cadena
         area_materia = area_materia1
         actualizar = False
         departamento = dpto
